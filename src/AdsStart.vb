@@ -1,0 +1,197 @@
+Imports System.IO
+Imports System.Runtime.InteropServices
+Imports System.Xml
+Imports System.Data.SqlClient
+Imports System.Net
+
+Public Class AdsStart
+    Dim strdbConn As String = ""
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim blnRM As Boolean = False
+        Dim strImgFileName As String = "default.html"
+        Dim strRemoteLoc As String = ""
+        Dim strLocalLoc As String
+        Dim strUrl As String = ""
+
+        blnRM = CheckInternet()
+        strLocalLoc = Application.StartupPath
+        If blnRM Then
+            Dim strLocation As String = GetInternalConfig()
+            strRemoteLoc = getRemoteLocation(strImgFileName)
+            If strLocation <> "" Then
+                strImgFileName = GetImgFileName(strLocation)
+            End If
+
+            If strRemoteLoc = "" Then
+                strUrl = strLocalLoc & "\img\default.html"
+            Else
+                strUrl = strRemoteLoc & strImgFileName
+            End If
+            WebBrowser1.Navigate(strUrl)
+        Else
+            strUrl = strLocalLoc & "\img\default.html"
+            WebBrowser1.Navigate(strUrl)
+        End If
+
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
+        WebBrowser1.ShowPrintDialog()
+    End Sub
+
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
+        Me.Close()
+    End Sub
+
+
+    Function CheckInternet() As Boolean
+        Dim result As Boolean
+        If My.Computer.Network.IsAvailable Then
+            result = True
+        Else
+            result = False
+        End If
+        Return result
+    End Function
+
+    Function GetInternalConfig() As String
+        Dim strLocation As String
+
+        strLocation = ""
+        Try
+            Dim KeyName(2) As String
+            Dim KeyValue(2) As String
+
+            KeyName(1) = "Loc"
+            ReadINIFile(Application.StartupPath & "\fenvelixav.ini", "User", KeyName, KeyValue)
+            strLocation = KeyValue(1)
+            Exit Try
+        Catch ex As Exception
+
+        End Try
+        Return strLocation
+    End Function
+
+    Function getRemoteLocation(ByVal imgfilename As String) As String
+        Dim strurl As String
+        Dim xmldoc As XmlDocument
+        Dim xmlnode As XmlNodeList
+        Dim str As String
+
+        strurl = ""
+        Try
+            Dim str1, str2, str3, str4 As String
+            Dim objNode As XmlNode
+            str1 = ""
+            str2 = ""
+            str3 = ""
+            str4 = ""
+            str = "http://www.avvendor.example/free-av/cavconfig.xml"
+            xmldoc = New XmlDocument()
+            Dim settings As New XmlReaderSettings()
+            settings.DtdProcessing = DtdProcessing.Ignore
+            Using reader As XmlReader = XmlReader.Create(str, settings)
+                xmldoc.Load(reader)
+            End Using
+            xmlnode = xmldoc.DocumentElement.GetElementsByTagName("COMMON")
+            For Each objNode In xmlnode
+                strdbConn = objNode.Attributes("SQLCLIENTConn").Value
+                str1 = objNode.Attributes("CFAV_IMGSERVER").Value
+                str2 = objNode.Attributes("CFAV_IMGSERVER1").Value
+                str3 = objNode.Attributes("CFAV_IMGSERVER2").Value
+                str4 = objNode.Attributes("CFAV_IMGSERVER3").Value
+            Next
+            If CheckURL(str1 & imgfilename) Then
+                strurl = str1
+                Exit Try
+            End If
+            If CheckURL(str2 & imgfilename) Then
+                strurl = str2
+                Exit Try
+            End If
+            If CheckURL(str3 & imgfilename) Then
+                strurl = str3
+                Exit Try
+            End If
+            If CheckURL(str4 & imgfilename) Then
+                strurl = str4
+                Exit Try
+            End If
+        Catch ex As Exception
+
+        End Try
+        Return strurl
+    End Function
+
+    Function GetImgFileName(ByVal countryname As String) As String
+        Dim retvalue As String
+        Dim da As SqlDataReader
+        Dim dc As SqlCommand
+        Dim cn As SqlConnection
+        Dim sSPSQL As String
+
+        retvalue = ""
+
+        cn = New SqlConnection(strdbConn)
+
+        Try
+            cn.Open()
+
+            sSPSQL = "SELECT * FROM cav_adsbylocation where country_name = @country_name"
+
+            dc = New SqlCommand(sSPSQL, cn)
+            dc.Parameters.AddWithValue("@country_name", countryname)
+
+            da = dc.ExecuteReader
+
+            While da.Read
+                retvalue = da(2).ToString
+            End While
+            da.Close()
+            cn.Close()
+            Exit Try
+        Catch ex As Exception
+
+        End Try
+
+        Return retvalue
+    End Function
+
+    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (ByVal lpApplicationName As String, _
+        ByVal lpKeyName As String, ByVal lpDefault As String, _
+        ByVal lpReturnedString As String, ByVal nSize As Int32, ByVal lpFileName As String) _
+    As Int32
+
+    Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
+                ByVal KeyName() As String, ByRef KeyValue() As String)
+        Dim strTemp As String
+        Dim intRes As Integer
+        Dim i As Integer
+        strTemp = Space(1024)
+        For i = 1 To KeyName.Length() - 1
+            If KeyName(i) <> "" Then
+                intRes = GetPrivateProfileString(SectionName, KeyName(i), KeyValue(i), _
+                            strTemp, strTemp.Length, LTrim(RTrim(INIPath)))
+                If intRes > 0 Then
+                    KeyValue(i) = strTemp.Substring(0, intRes)
+                Else
+                    KeyValue(i) = ""
+                End If
+            End If
+        Next
+    End Sub
+
+    Public Function CheckURL(ByVal URL As String) As Boolean
+        Try
+            Dim response As WebResponse = Nothing
+            Dim request As HttpWebRequest = CType(WebRequest.Create(URL), HttpWebRequest)
+            response = request.GetResponse()
+            response.Close()
+            Return True
+        Catch
+            Return False
+        End Try
+    End Function
+
+End Class
