@@ -39,4 +39,14 @@ Namespace My
             End Get
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+
+        Friend ReadOnly Property Settings() As Global.AdsStartHTML.My.MySettings
+            Get
+                Return Global.AdsStartHTML.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
