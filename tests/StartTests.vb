@@ -3,13 +3,25 @@
 Public Class StartTests
 
     <Fact>
-    Public Sub FormOpensAndCloseButtonClosesIt()
-        Dim form As New AdsStartHTML.AdsStart()
-        form.Show()
-        Assert.True(form.Visible)
-        Assert.NotNull(form.Icon)
-        CType(form.Controls("btnClose"), Button).PerformClick()
-        Assert.True(form.IsDisposed)
+    Public Sub ProgramOpensItsWindowAndEndsWhenCloseIsClicked()
+        Dim window As Form = Nothing
+        Dim wasVisible, closed As Boolean
+        Dim clickClose As EventHandler = Sub(sender, e)
+                                             If window Is Nothing AndAlso Application.OpenForms.Count > 0 Then
+                                                 window = Application.OpenForms(0)
+                                                 wasVisible = window.Visible
+                                                 CType(window.Controls("btnClose"), Button).PerformClick()
+                                                 closed = window.IsDisposed
+                                                 If Not closed Then Application.Exit()
+                                             End If
+                                         End Sub
+        AddHandler Application.Idle, clickClose
+        Dim exitCode As Integer = AppDomain.CurrentDomain.ExecuteAssembly(GetType(AdsStartHTML.AdsStart).Assembly.Location)
+        RemoveHandler Application.Idle, clickClose
+        Assert.Equal(0, exitCode)
+        Assert.IsType(Of AdsStartHTML.AdsStart)(window)
+        Assert.True(wasVisible)
+        Assert.True(closed)
     End Sub
 
     <Fact>
