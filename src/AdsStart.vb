@@ -21,6 +21,7 @@ Public Class AdsStart
             strRemoteLoc = getRemoteLocation(strImgFileName)
             If strLocation <> "" Then
                 strImgFileName = GetImgFileName(strLocation)
+                If strImgFileName = "" OrElse Not CheckURL(strRemoteLoc & strImgFileName) Then strImgFileName = "default.html"
             End If
 
             If strRemoteLoc = "" Then
