@@ -154,6 +154,8 @@ Public Class AdsStart
             Exit Try
         Catch ex As Exception
 
+        Finally
+            cn.Close()
         End Try
 
         Return retvalue
