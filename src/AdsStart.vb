@@ -21,7 +21,9 @@ Public Class AdsStart
             strRemoteLoc = getRemoteLocation(strImgFileName)
             If strLocation <> "" Then
                 strImgFileName = GetImgFileName(strLocation)
-                If strImgFileName = "" OrElse Not CheckURL(strRemoteLoc & strImgFileName) Then strImgFileName = "default.html"
+                If strImgFileName = "" OrElse Not CheckURL(strRemoteLoc & strImgFileName) Then
+                    strImgFileName = "default.html"
+                End If
             End If
 
             If strRemoteLoc = "" Then
