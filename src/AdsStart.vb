@@ -7,7 +7,7 @@ Imports System.Net
 Public Class AdsStart
     Dim strdbConn As String = ""
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub AdsStart_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim blnRM As Boolean = False
         Dim strImgFileName As String = "default.html"
         Dim strRemoteLoc As String = ""
@@ -39,7 +39,7 @@ Public Class AdsStart
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
+    Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         WebBrowser1.ShowPrintDialog()
     End Sub
 
