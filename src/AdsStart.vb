@@ -80,45 +80,45 @@ Public Class AdsStart
         Dim strurl As String
         Dim xmldoc As XmlDocument
         Dim xmlnode As XmlNodeList
-        Dim str As String
+        Dim strConfigUrl As String
 
         strurl = ""
         Try
-            Dim str1, str2, str3, str4 As String
+            Dim strImgServer, strImgServer1, strImgServer2, strImgServer3 As String
             Dim objNode As XmlNode
-            str1 = ""
-            str2 = ""
-            str3 = ""
-            str4 = ""
-            str = "http://www.avvendor.example/free-av/cavconfig.xml"
+            strImgServer = ""
+            strImgServer1 = ""
+            strImgServer2 = ""
+            strImgServer3 = ""
+            strConfigUrl = "http://www.avvendor.example/free-av/cavconfig.xml"
             xmldoc = New XmlDocument()
             Dim settings As New XmlReaderSettings()
             settings.DtdProcessing = DtdProcessing.Ignore
-            Using reader As XmlReader = XmlReader.Create(str, settings)
+            Using reader As XmlReader = XmlReader.Create(strConfigUrl, settings)
                 xmldoc.Load(reader)
             End Using
             xmlnode = xmldoc.DocumentElement.GetElementsByTagName("COMMON")
             For Each objNode In xmlnode
                 strdbConn = objNode.Attributes("SQLCLIENTConn").Value
-                str1 = objNode.Attributes("CFAV_IMGSERVER").Value
-                str2 = objNode.Attributes("CFAV_IMGSERVER1").Value
-                str3 = objNode.Attributes("CFAV_IMGSERVER2").Value
-                str4 = objNode.Attributes("CFAV_IMGSERVER3").Value
+                strImgServer = objNode.Attributes("CFAV_IMGSERVER").Value
+                strImgServer1 = objNode.Attributes("CFAV_IMGSERVER1").Value
+                strImgServer2 = objNode.Attributes("CFAV_IMGSERVER2").Value
+                strImgServer3 = objNode.Attributes("CFAV_IMGSERVER3").Value
             Next
-            If CheckURL(str1 & imgfilename) Then
-                strurl = str1
+            If CheckURL(strImgServer & imgfilename) Then
+                strurl = strImgServer
                 Exit Try
             End If
-            If CheckURL(str2 & imgfilename) Then
-                strurl = str2
+            If CheckURL(strImgServer1 & imgfilename) Then
+                strurl = strImgServer1
                 Exit Try
             End If
-            If CheckURL(str3 & imgfilename) Then
-                strurl = str3
+            If CheckURL(strImgServer2 & imgfilename) Then
+                strurl = strImgServer2
                 Exit Try
             End If
-            If CheckURL(str4 & imgfilename) Then
-                strurl = str4
+            If CheckURL(strImgServer3 & imgfilename) Then
+                strurl = strImgServer3
                 Exit Try
             End If
         Catch ex As Exception
