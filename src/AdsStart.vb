@@ -69,7 +69,6 @@ Public Class AdsStart
             KeyName(1) = "Loc"
             ReadINIFile(Application.StartupPath & "\fenvelixav.ini", "User", KeyName, KeyValue)
             strLocation = KeyValue(1)
-            Exit Try
         Catch ex As Exception
 
         End Try
@@ -153,7 +152,6 @@ Public Class AdsStart
             End While
             da.Close()
             cn.Close()
-            Exit Try
         Catch ex As Exception
 
         Finally
