@@ -151,7 +151,6 @@ Public Class AdsStart
                 retvalue = da(2).ToString
             End While
             da.Close()
-            cn.Close()
         Catch ex As Exception
 
         Finally
