@@ -78,7 +78,7 @@ Public Class AdsStart
     Function getRemoteLocation(ByVal imgfilename As String) As String
         Dim strurl As String
         Dim xmldoc As XmlDocument
-        Dim xmlnode As XmlNodeList
+        Dim xmlnodes As XmlNodeList
         Dim strConfigUrl As String
 
         strurl = ""
@@ -96,8 +96,8 @@ Public Class AdsStart
             Using reader As XmlReader = XmlReader.Create(strConfigUrl, settings)
                 xmldoc.Load(reader)
             End Using
-            xmlnode = xmldoc.DocumentElement.GetElementsByTagName("COMMON")
-            For Each objNode In xmlnode
+            xmlnodes = xmldoc.DocumentElement.GetElementsByTagName("COMMON")
+            For Each objNode In xmlnodes
                 strdbConn = objNode.Attributes("SQLCLIENTConn").Value
                 strImgServer = objNode.Attributes("CFAV_IMGSERVER").Value
                 strImgServer1 = objNode.Attributes("CFAV_IMGSERVER1").Value
