@@ -8,15 +8,15 @@ Public Class AdsStart
     Dim strdbConn As String = ""
 
     Private Sub AdsStart_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim blnRM As Boolean = False
+        Dim blnInternet As Boolean = False
         Dim strImgFileName As String = "default.html"
         Dim strRemoteLoc As String = ""
         Dim strLocalLoc As String
         Dim strUrl As String = ""
 
-        blnRM = CheckInternet()
+        blnInternet = CheckInternet()
         strLocalLoc = Application.StartupPath
-        If blnRM Then
+        If blnInternet Then
             Dim strLocation As String = GetInternalConfig()
             strRemoteLoc = getRemoteLocation(strImgFileName)
             If strLocation <> "" Then
